@@ -8,20 +8,22 @@ Module CF
         ByVal lpKeyName As String, ByVal nDefault As Integer, ByVal lpFileName As String) As Integer
 
 
+    ' Text that can be non-ASCII (values, the file's path) is marshaled as a plain string: without
+    ' MarshalAs, Declare copies each String back (VBByRefStr), which Mono fails on multi-byte text.
     Declare Auto Function GetPrivateProfileString Lib "KERNEL32.DLL" _
     (ByVal lpAppName As String, _
      ByVal lpKeyName As String, _
      ByVal lpDefault As String, _
      ByVal lpReturnedString As System.Text.StringBuilder, _
      ByVal nSize As Integer, _
-     ByVal lpFileName As String) As Integer
+     <MarshalAs(UnmanagedType.LPTStr)> ByVal lpFileName As String) As Integer
 
     Declare Function WritePrivateProfileString Lib "KERNEL32.DLL" _
         Alias "WritePrivateProfileStringA" _
         (ByVal lpAppName As String, _
          ByVal lpKeyName As String, _
-         ByVal lpString As String, _
-         ByVal lpFileName As String) As Integer
+         <MarshalAs(UnmanagedType.LPStr)> ByVal lpString As String, _
+         <MarshalAs(UnmanagedType.LPStr)> ByVal lpFileName As String) As Integer
 
     'str:ファイル名に合う文字列を抽出
     'toponly:フォルダ直下のみ探す場合、true
@@ -270,6 +272,8 @@ Module CF
     'fileName：fileNameは上書きするので気をつけて
     'quality：90くらいを推奨
     Public Sub SaveImage(ByVal fileName As String, ByVal quality As Integer)
+        ' GDI+ takes no "\" in a path on Mono (MONO_IOMAP does not reach it).
+        fileName = Replace(fileName, "\", System.IO.Path.DirectorySeparatorChar)
         Dim src As New Bitmap(fileName)
         ' Copying into a new Bitmap and disposing src frees the lock GDI+ holds on the file, so
         ' the same path can be written again.

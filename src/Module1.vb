@@ -558,7 +558,7 @@ Module Module1
 
                 ' Image.FromFile keeps the file open, so it is disposed before flac reads the
                 ' cover.
-                Dim FORMAT As Image = Image.FromFile(GV.Cover)
+                Dim FORMAT As Image = Image.FromFile(Replace(GV.Cover, "\", Path.DirectorySeparatorChar))
 
                 If FORMAT.RawFormat.Equals(ImageFormat.Bmp) Then
                     Covertype = "image/bmp"
@@ -819,7 +819,7 @@ Module Module1
 
                 Dim srcFile As String = BaseDir & GV.name
                 Dim Covertype As String = ""
-                Dim Eimage As Image = Image.FromFile(srcFile)
+                Dim Eimage As Image = Image.FromFile(Replace(srcFile, "\", Path.DirectorySeparatorChar))
 
                 If Eimage.RawFormat.Equals(ImageFormat.Bmp) Then
                     Covertype = ".bmp"
