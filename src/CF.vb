@@ -55,7 +55,7 @@ Module CF
                     'ある文字列がどこに存在するかを返す
                     If list(i).IndexOf(splitStr(j), vc) > 0 Then
                         v += 1
-                        vc = list(i).IndexOf(splitStr(j)) + 1
+                        vc = list(i).IndexOf(splitStr(j), vc) + 1
                     End If
                 Next
 
@@ -304,8 +304,11 @@ Module CF
         SaveFileName = System.IO.Path.ChangeExtension(fileName, SaveFileName)
 
         'jpegファイルとして保存します
-        bmp.Save(SaveFileName, ici, ePara)
-        bmp.Dispose()
+        Try
+            bmp.Save(SaveFileName, ici, ePara)
+        Finally
+            bmp.Dispose()
+        End Try
     End Sub
 
     'GDI+

@@ -38,9 +38,9 @@ Public Class Form1
           String())
         Dim f As String
         For Each f In fs
-            ' Matching is exact and case-sensitive, so only lowercase .wav, .wv and .flac paths
-            ' are queued; other dropped files are ignored.
-            If Path.GetExtension(f) = ".wav" Or Path.GetExtension(f) = ".wv" Or Path.GetExtension(f) = ".flac" Then
+            ' Only .wav, .wv and .flac paths, in any case, are queued; other dropped files are
+            ' ignored.
+            If LCase(Path.GetExtension(f)) = ".wav" Or LCase(Path.GetExtension(f)) = ".wv" Or LCase(Path.GetExtension(f)) = ".flac" Then
                 ListBox1.Items.Add(f)
             End If
         Next f
@@ -60,13 +60,13 @@ Public Class Form1
         BackgroundWorker1.WorkerSupportsCancellation = True     'キャンセル許可
         runbtn.Enabled = False
         stopbtn.Enabled = True
-        BackgroundWorker1.RunWorkerAsync()
+        BackgroundWorker1.RunWorkerAsync(ListBox1.Items(0))
     End Sub
     Private Sub BackgroundWorker1_DoWork(ByVal sender As Object, ByVal e As System.ComponentModel.DoWorkEventArgs) Handles BackgroundWorker1.DoWork
         Dim worker As BackgroundWorker = CType(sender, BackgroundWorker)
-        ' The head of the list is the file being converted; it stays there until
-        ' RunWorkerCompleted removes it.
-        Dim filename As String = ListBox1.Items(0)
+        ' The head of the list is the file being converted, handed in by the UI thread; it stays
+        ' there until RunWorkerCompleted removes it.
+        Dim filename As String = e.Argument
 
         ' A failed conversion ends the whole program with exit code 255.
         If Not CF.DosCP(AppPath & "\easywavpack.exe", """" & filename & """", False) Then
@@ -97,13 +97,13 @@ Public Class Form1
                 ListBox1.SetSelected(0, True)
                 ' The worker is no longer busy when this event fires, so it can be restarted for
                 ' the next file.
-                BackgroundWorker1.RunWorkerAsync()
+                BackgroundWorker1.RunWorkerAsync(ListBox1.Items(0))
             End If
         End If
     End Sub
 
     Private Sub runbtn_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles runbtn.Click
-        BackgroundWorker1.RunWorkerAsync()
+        BackgroundWorker1.RunWorkerAsync(ListBox1.Items(0))
         runbtn.Enabled = False
         stopbtn.Enabled = True
     End Sub
@@ -114,10 +114,12 @@ Public Class Form1
     Private Sub setbtn_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles setbtn.Click
         Dim sub01 As Setting = New Setting()
         sub01.ShowDialog(Me)
+        sub01.Dispose()
     End Sub
     Private Sub infobtn_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles infobtn.Click
         Dim sub02 As info = New info()
         sub02.ShowDialog(Me)
+        sub02.Dispose()
     End Sub
 
     Private Sub runbtn_Paint(ByVal sender As Object, ByVal e As System.Windows.Forms.PaintEventArgs) Handles runbtn.Paint

@@ -56,8 +56,8 @@ Module Module1
 
             '通常エンコード
             If GV.CLAr.Count = 1 Then
-                ' The extension comparison is case-sensitive, so ".WAV" takes the error branch.
-                Dim File As String = System.IO.Path.GetExtension(GV.CLAr(0))
+                ' The extension is compared in lower case, so ".WAV" counts as ".wav".
+                Dim File As String = LCase(System.IO.Path.GetExtension(GV.CLAr(0)))
                 If File = ".wav" Then
                     'wavエンコードモード
                     GV.Mode = "encode"
@@ -301,9 +301,9 @@ Module Module1
 
         'eac用デコード
         WriteLog("デコードします")
-        If System.IO.Path.GetExtension(GV.Input) = ".wv" Then
+        If LCase(System.IO.Path.GetExtension(GV.Input)) = ".wv" Then
             WavPackDecode(False)
-        ElseIf System.IO.Path.GetExtension(GV.Input) = ".flac" Then
+        ElseIf LCase(System.IO.Path.GetExtension(GV.Input)) = ".flac" Then
             FlacDecode(False)
         End If
 
@@ -886,21 +886,15 @@ Module Module1
                 Dim str = IO.File.ReadAllText(file, enc)
 
                 '書き出し
-                Dim CueIndex As Integer = str.IndexOf("CUESHEET=")
-                Dim LogIndex As Integer = str.IndexOf("LOG=")
                 Dim cuesheet As String = ""
                 Dim log As String = ""
 
-                If LogIndex = -1 Then
-                    cuesheet = str.Substring(9)
-                ElseIf Not LogIndex = 1 Then
-                    ' "CUESHEET=" is 9 characters, and the exported text is assumed to start with
-                    ' it. The cue sheet then runs up to the line break before "LOG=". If LOG= sits
-                    ' at index 50, Substring(9, 40) takes indexes 9 to 48 and leaves out the
-                    ' separator at 49.
-                    cuesheet = str.Substring(9, (LogIndex) - 10)
-                    log = str.Substring(LogIndex + 4)
-                End If
+                ' Each tag starts a line with its name and "=", in any order among other tags. Its
+                ' value runs up to the line break before the next tag, which is left out.
+                For Each tag As String In RegularExpressions.Regex.Split(str, "\n(?=\w+=)")
+                    If tag.StartsWith("CUESHEET=") Then cuesheet = tag.Substring(9)
+                    If tag.StartsWith("LOG=") Then log = tag.Substring(4)
+                Next
 
                 If Not cuesheet = "" Then
                     Dim cuefile As String = BaseDir & System.IO.Path.GetFileNameWithoutExtension(GV.Output) & ".cue"

@@ -81,6 +81,20 @@ Public Class ConversionTests
     End Sub
 
     <Fact>
+    Public Sub FlacTagsAreFoundAmongOtherTagsInAnyOrder()
+        File.WriteAllText(Path.Combine(folder, "log.txt"), LogText)
+        Tool("flac", "-s -f -T ARTIST=Artist --tag-from-file=""LOG=" & Path.Combine(folder, "log.txt") & """ -T CATALOG=123 --tag-from-file=""CUESHEET=" &
+             Path.Combine(folder, "CDImage.cue") & """ -T TITLE=Album -o " & InFolder("Album.flac") & " " & InFolder("CDImage.wav"))
+        Tool("flac", "-s -f -T ARTIST=Artist -T TITLE=Album -o " & InFolder("Plain.flac") & " " & InFolder("CDImage.wav"))
+        RunStart(folder, Path.Combine(folder, "Album.flac"))
+        Assert.Equal(CueText.Replace("CDImage.wav", "Album.wav"), Read("Album.cue"))
+        Assert.Equal(LogText, Read("Album.log"))
+        RunStart(folder, Path.Combine(folder, "Plain.flac"))
+        Assert.True(File.Exists(Path.Combine(folder, "Plain.wav")))
+        Assert.False(File.Exists(Path.Combine(folder, "Plain.cue")))
+    End Sub
+
+    <Fact>
     Public Sub RipperCallEncodesRelativeToTheWorkingFolder()
         RunStart(folder, "CDImage.wav", "Rip.wv", "CDImage")
         AssertWavPackTags(InFolder("Rip.wv"))
