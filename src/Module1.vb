@@ -57,12 +57,12 @@ Module Module1
             '通常エンコード
             If GV.CLAr.Count = 1 Then
                 ' The extension is compared in lower case, so ".WAV" counts as ".wav".
-                Dim File As String = LCase(System.IO.Path.GetExtension(GV.CLAr(0)))
-                If File = ".wav" Then
+                Dim Extension As String = LCase(System.IO.Path.GetExtension(GV.CLAr(0)))
+                If Extension = ".wav" Then
                     'wavエンコードモード
                     GV.Mode = "encode"
                     WvEncode()
-                ElseIf File = ".wv" Or File = ".flac" Then
+                ElseIf Extension = ".wv" Or Extension = ".flac" Then
                     'デコードモード
                     GV.Mode = "decode"
                     wvdecode()
@@ -342,7 +342,7 @@ Module Module1
 
     Sub wv2lame()
 
-        Dim EncTitle As String = CStr(GV.CLAr(1))
+        Dim WvFolder As String = CStr(GV.CLAr(1))
         Dim EncArtist As String = CStr(GV.CLAr(2))
         Dim EncAlbum As String = CStr(GV.CLAr(3))
         GV.EncV = CStr(GV.CLAr(4))
@@ -367,8 +367,8 @@ Module Module1
         ReplaceFilenameSP(EncAlbum)
 
         '入力ファイル検索
-        If GV.InputLame = "" Then GV.InputLame = SearchStrFile(EncTitle, False, EncArtist & " " & EncAlbum, ".wv")
-        If GV.InputLame = "" Then GV.InputLame = SearchStrFile(EncTitle, False, EncArtist & " " & EncAlbum, ".flac")
+        If GV.InputLame = "" Then GV.InputLame = SearchStrFile(WvFolder, False, EncArtist & " " & EncAlbum, ".wv")
+        If GV.InputLame = "" Then GV.InputLame = SearchStrFile(WvFolder, False, EncArtist & " " & EncAlbum, ".flac")
 
         WriteLog("入力ファイル ：" & GV.InputLame)
 
@@ -461,50 +461,50 @@ Module Module1
     End Sub
 
     Sub WavPackEncode()
-        Dim Exnames As String
+        Dim WvSelfx As String
         Dim WavPack As String
 
         '入力ファイル検索
         CueSheetRead()
         APEv2Check()
 
-        Dim LameOption As String = ""
+        Dim WavPackOption As String = ""
 
         'Wavpackオプション作成
         If Not GV.Cover = "" Then
-            LameOption = LameOption & "--write-binary-tag ""Cover Art (Front)=@" & GV.Cover & """ "
+            WavPackOption = WavPackOption & "--write-binary-tag ""Cover Art (Front)=@" & GV.Cover & """ "
         End If
         If Not GV.LogFile = "" Then
-            LameOption = LameOption & "--write-binary-tag ""Log=@" & GV.LogFile & """ "
+            WavPackOption = WavPackOption & "--write-binary-tag ""Log=@" & GV.LogFile & """ "
         End If
         ' -e is added only for the exact text "True", -h for "高" and -f for "低". Any other value
         ' keeps the WavPack default.
         If GV.IniWvExe = "True" Then
-            LameOption += "-e "
+            WavPackOption += "-e "
         End If
 
         If GV.IniWvCmp = "高" Then
-            LameOption += "-h "
+            WavPackOption += "-h "
         ElseIf GV.IniWvCmp = "低" Then
-            LameOption += "-f "
+            WavPackOption += "-f "
         End If
 
         ' MSSDLだとタグエラーでるので
-        LameOption += "-y "
+        WavPackOption += "-y "
 
         If Not GV.CueSheet = "" Then
-            LameOption = LameOption & "-w ""cuesheet=@" & GV.CueSheet & """ "
+            WavPackOption = WavPackOption & "-w ""cuesheet=@" & GV.CueSheet & """ "
         End If
         ' The output comes last, after every option, and may already have been renamed by
         ' CueSheetRead.
-        LameOption = LameOption & """" & GV.Input & """" & Strings.Space(1) & """" & GV.Output & """"
+        WavPackOption = WavPackOption & """" & GV.Input & """" & Strings.Space(1) & """" & GV.Output & """"
 
         ' WavPackコマンド表示
-        WriteLog("コマンドラインオプション：" & LameOption)
+        WriteLog("コマンドラインオプション：" & WavPackOption)
 
         ' WavPackSFX用残しておく
-        Exnames = FindFile(GV.AppPath, "wvselfx.exe")
-        If Exnames = Nothing Then
+        WvSelfx = FindFile(GV.AppPath, "wvselfx.exe")
+        If WvSelfx = Nothing Then
             WriteLog("wvselfx.exeが見つかりません")
             Environment.Exit(255)
         End If
@@ -519,7 +519,7 @@ Module Module1
             Environment.Exit(255)
         Else
             WriteLog("WavPackエンコード中です・・・")
-            If DosCP(WavPack, LameOption, True) = False Then
+            If DosCP(WavPack, WavPackOption, True) = False Then
                 WriteLog("wavpack.exe実行中にエラーが発生しました")
                 Environment.Exit(255)
             Else
@@ -558,18 +558,18 @@ Module Module1
 
                 ' Image.FromFile keeps the file open, so it is disposed before flac reads the
                 ' cover.
-                Dim FORMAT As Image = Image.FromFile(Replace(GV.Cover, "\", Path.DirectorySeparatorChar))
+                Dim CoverImage As Image = Image.FromFile(Replace(GV.Cover, "\", Path.DirectorySeparatorChar))
 
-                If FORMAT.RawFormat.Equals(ImageFormat.Bmp) Then
+                If CoverImage.RawFormat.Equals(ImageFormat.Bmp) Then
                     Covertype = "image/bmp"
-                ElseIf FORMAT.RawFormat.Equals(ImageFormat.Jpeg) Then
+                ElseIf CoverImage.RawFormat.Equals(ImageFormat.Jpeg) Then
                     Covertype = "image/jpg"
-                ElseIf FORMAT.RawFormat.Equals(ImageFormat.Png) Then
+                ElseIf CoverImage.RawFormat.Equals(ImageFormat.Png) Then
                     Covertype = "image/png"
                 Else
                     WriteLog("埋め込み画像の種類を特定できませんでした")
                 End If
-                FORMAT.Dispose()
+                CoverImage.Dispose()
             End If
 
             ' The picture spec is type|MIME|description|size|file, and type 3 marks a front cover.
