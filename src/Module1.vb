@@ -15,13 +15,11 @@ Module Module1
             ' shown. It is resized to 50x50 once command-line work begins.
             MoveWindow(p.MainWindowHandle, 0, 10, 0, 0, 1)
 
-            Dim i As Boolean
             'ログファイル出力
             Try
                 ' A True result truncates the log file. Any failure is swallowed so logging can
                 ' never stop the run.
-                i = AppStart()
-                If i = True Then
+                If AppStart() Then
                     IO.File.WriteAllText(GV.filePath, "", GV.enc)
                 End If
             Catch ex As Exception
@@ -33,9 +31,8 @@ Module Module1
             GV.LoadINI()
 
             '引数分離
-            i = Not GetCommand(GV.CLAr)
             'エラーチェック
-            If (i = True) Then
+            If Not GetCommand(GV.CLAr) Then
                 WriteLog("コマンド抜き出しでエラーが発生しました")
                 ' Every failure exits with 255. Only a finished command reaches the exit 0 at the
                 ' end.
@@ -159,53 +156,43 @@ Module Module1
     ''' over any file of that type, and for covers bmp is preferred over png, then jpg.
     ''' </summary>
     Sub FindAddFile()
-        Dim i As Boolean = (GV.Cover = "")
-        If i = True Then
+        If GV.Cover = "" Then
             GV.Cover = SearchStrFile(GV.CD, True, GV.Orgname, ".bmp")
         End If
 
-        i = (GV.Cover = "")
-        If i = True Then
+        If GV.Cover = "" Then
             GV.Cover = SearchStrFile(GV.CD, True, GV.Orgname, ".png")
         End If
 
-        i = (GV.Cover = "")
-        If i = True Then
+        If GV.Cover = "" Then
             GV.Cover = SearchStrFile(GV.CD, True, GV.Orgname, ".jpg")
         End If
 
-        i = (GV.Cover = "")
-        If i = True Then
+        If GV.Cover = "" Then
             GV.Cover = SearchStrFile(GV.CD, True, "*", ".bmp")
         End If
 
-        i = (GV.Cover = "")
-        If i = True Then
+        If GV.Cover = "" Then
             GV.Cover = SearchStrFile(GV.CD, True, "*", ".png")
         End If
 
-        i = (GV.Cover = "")
-        If i = True Then
+        If GV.Cover = "" Then
             GV.Cover = SearchStrFile(GV.CD, True, "*", ".jpg")
         End If
 
-        i = (GV.CueSheet = "")
-        If i = True Then
+        If GV.CueSheet = "" Then
             GV.CueSheet = SearchStrFile(GV.CD, True, GV.Orgname, ".cue")
         End If
 
-        i = (GV.CueSheet = "")
-        If i = True Then
+        If GV.CueSheet = "" Then
             GV.CueSheet = SearchStrFile(GV.CD, True, "*", ".cue")
         End If
 
-        i = (GV.LogFile = "")
-        If i = True Then
+        If GV.LogFile = "" Then
             GV.LogFile = SearchStrFile(GV.CD, True, GV.Orgname, ".log")
         End If
 
-        i = (GV.LogFile = "")
-        If i = True Then
+        If GV.LogFile = "" Then
             GV.LogFile = SearchStrFile(GV.CD, True, "*", ".log")
         End If
 
@@ -325,7 +312,7 @@ Module Module1
                     ' throws and the catch shows a message box. Replace swaps every occurrence of
                     ' the old name in the text, not only on the FILE line. For example, FILE
                     ' "tmp.wav" WAVE becomes FILE "Album.wav" WAVE when the output is Album.wav.
-                    Index2 = str.IndexOf("" & """ WAVE" & vbCrLf, Index + 6)
+                    Index2 = str.IndexOf(""" WAVE" & vbCrLf, Index + 6)
                     album = str.Substring(Index + 6, Index2 - (Index + 6))
                     str = Replace(str, album, System.IO.Path.GetFileNameWithoutExtension(GV.Output) & ".wav")
 
@@ -634,8 +621,7 @@ Module Module1
     Sub CueSheetRead()
         '余分情報読み込み
         Try
-            Dim i As Boolean = Not GV.CueSheet = ""
-            If i = True Then
+            If Not GV.CueSheet = "" Then
 
                 Dim file As String = GV.CueSheet
                 Dim enc As Encoding = Encoding.GetEncoding("shift_jis")
@@ -648,7 +634,7 @@ Module Module1
                     ' The offset 11 is the length of PERFORMER followed by a space and a quote.
                     ' Only the first occurrence is read, and the value must end with a quote and
                     ' CRLF.
-                    Index2 = str.IndexOf("" & """" & vbCrLf, Index + 11)
+                    Index2 = str.IndexOf("""" & vbCrLf, Index + 11)
                     Per = str.Substring(Index + 11, Index2 - (Index + 11))
                     ReplaceFilename(Per)
                 End If
@@ -660,7 +646,7 @@ Module Module1
                     ' The offset 7 is the length of TITLE followed by a space and a quote. The
                     ' first TITLE in the file is taken, so the disc title must come before any
                     ' track title.
-                    Index2 = str.IndexOf("" & """" & vbCrLf, Index + 7)
+                    Index2 = str.IndexOf("""" & vbCrLf, Index + 7)
                     tit = str.Substring(Index + 7, Index2 - (Index + 7))
                     ReplaceFilename(tit)
                 End If
