@@ -149,40 +149,40 @@ Module CF
     Public Function GetCommand(ByRef CommandLineAr As ArrayList) As Boolean
         Try
             ' Environment.CommandLine still contains the program path, so the first token is
-            ' dropped through msgshow.
+            ' dropped through PastProgramPath.
             Dim CommandLine As String = Environment.CommandLine ' CommandLine取得
 
             Dim CLstr As String = ""    ''CommandLineの文字列がはいる
-            Dim ZOU As Boolean = False
-            Dim msgshow As Boolean = False
+            Dim InQuote As Boolean = False
+            Dim PastProgramPath As Boolean = False
 
             For i As Integer = 0 To CommandLine.Length - 1
                 CLstr &= CommandLine(i)
-                ' Quotes toggle ZOU, so spaces inside a quoted section do not end a token.
-                If CommandLine(i) = CStr(ControlChars.Quote) And Not ZOU Then
-                    '「"」があった場合ZOUをON
-                    ZOU = True
+                ' Quotes toggle InQuote, so spaces inside a quoted section do not end a token.
+                If CommandLine(i) = ControlChars.Quote And Not InQuote Then
+                    '「"」があった場合InQuoteをON
+                    InQuote = True
                 Else
-                    If CommandLine(i) = CStr(ControlChars.Quote) And ZOU Then
-                        'ZOUがTRUEで「"」があった場合
-                        ZOU = False       'ZOUをOFF
+                    If CommandLine(i) = ControlChars.Quote And InQuote Then
+                        'InQuoteがTRUEで「"」があった場合
+                        InQuote = False       'InQuoteをOFF
                     End If
                 End If
 
                 'CCを取得
                 'CLstrの末端にくればCCの最後文字
-                If (CommandLine(i) = " " And Not ZOU) Or i = CommandLine.Length - 1 Then
+                If (CommandLine(i) = " " And Not InQuote) Or i = CommandLine.Length - 1 Then
                     CLstr = CLstr.Trim()
                     ' Strips quotes only at the ends of the token. Example: "C:\a b\x.exe" -q "d
                     ' e.wav" adds -q and d e.wav.
                     CLstr = CLstr.Trim(ControlChars.Quote)
-                    If msgshow = True Then
+                    If PastProgramPath = True Then
                         ' Empty tokens from repeated spaces are skipped. Results are appended to
                         ' the caller's list, which is not cleared.
                         If CLstr <> "" Then CommandLineAr.Add(CLstr)
                     End If
                     CLstr = ""
-                    msgshow = True
+                    PastProgramPath = True
                 End If
             Next
 
@@ -297,7 +297,7 @@ Module CF
         Dim cutStr As String
         ' FilenameExtension is a list such as "*.JPG;*.JPEG;..."; the first entry "*.JPG" gives
         ' ".jpg".
-        cutStr = ici.FilenameExtension.Split(CChar(";"))(0)
+        cutStr = ici.FilenameExtension.Split(";"c)(0)
         SaveFileName = System.IO.Path.GetExtension(cutStr).ToLower()
 
         '拡張子を決定します
@@ -314,13 +314,13 @@ Module CF
     'GDI+
     'mineTypeに該当するImageCodecInfoオブジェクトを返します
     '該当するものが見つからない場合は、Nothingを返します
-    Public Function GetEncoderInfo(ByVal mineType As String) _
+    Public Function GetEncoderInfo(ByVal mimeType As String) _
         As System.Drawing.Imaging.ImageCodecInfo
         Dim j As Integer
         Dim encs As System.Drawing.Imaging.ImageCodecInfo()
         encs = System.Drawing.Imaging.ImageCodecInfo.GetImageEncoders()
         For j = 0 To encs.Length - 1
-            If encs(j).MimeType = mineType Then
+            If encs(j).MimeType = mimeType Then
                 Return encs(j)
             End If
         Next j
