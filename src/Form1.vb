@@ -1,11 +1,9 @@
 Imports System.ComponentModel
 Imports System.IO
 Public Class Form1
-    Dim command1 As String
-    Dim command2 As String
 
     Private Sub Form1_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
-        Me.Text = "EasyWavPack Ver.2.6"
+        Me.Text = SoftName & " " & Version
         Me.Activate()
         ListBox1.HorizontalScrollbar = True
         ListBox1.Items.Add(Initialmsg)
@@ -112,14 +110,14 @@ Public Class Form1
         BackgroundWorker1.CancelAsync()
     End Sub
     Private Sub setbtn_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles setbtn.Click
-        Dim sub01 As Setting = New Setting()
-        sub01.ShowDialog(Me)
-        sub01.Dispose()
+        Dim settingForm As Setting = New Setting()
+        settingForm.ShowDialog(Me)
+        settingForm.Dispose()
     End Sub
     Private Sub infobtn_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles infobtn.Click
-        Dim sub02 As info = New info()
-        sub02.ShowDialog(Me)
-        sub02.Dispose()
+        Dim infoForm As info = New info()
+        infoForm.ShowDialog(Me)
+        infoForm.Dispose()
     End Sub
 
     Private Sub runbtn_Paint(ByVal sender As Object, ByVal e As System.Windows.Forms.PaintEventArgs) Handles runbtn.Paint

@@ -25,7 +25,7 @@ Module Module1
             Catch ex As Exception
 
             End Try
-            WriteLog("EasyWavPack Ver.2.6(2013/7/9) Program:norvero")
+            WriteLog(GV.SoftName & " " & GV.Version & "(" & GV.LastUpdate & ") Program:" & GV.Programmer)
 
             'iniファイルチェック
             GV.LoadINI()
