@@ -38,7 +38,8 @@ Public Class Form1
         For Each f In fs
             ' Only .wav, .wv and .flac paths, in any case, are queued; other dropped files are
             ' ignored.
-            If LCase(Path.GetExtension(f)) = ".wav" Or LCase(Path.GetExtension(f)) = ".wv" Or LCase(Path.GetExtension(f)) = ".flac" Then
+            Dim Extension As String = LCase(Path.GetExtension(f))
+            If Extension = ".wav" Or Extension = ".wv" Or Extension = ".flac" Then
                 ListBox1.Items.Add(f)
             End If
         Next f
